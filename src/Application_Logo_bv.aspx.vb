@@ -217,7 +217,7 @@ Public Class Application_Logo_bv
                 Security.SaveLastUrl()
                 Page_Terminate("login.aspx")
             End If
-            If Not Security.CanList Then Page_Terminate("") ' Cancel if false
+            If Not Security.CanList Then Page_Terminate("") : ew_End() ' Cancel if false
 
             Security.UserID_Loading()
             If Security.IsLoggedIn() Then Security.LoadUserID()

@@ -4,6 +4,8 @@ Partial Public Class CompanyAwardsDictionarygrid
     Inherits AspNetMaker9_Travel_System_Centralized ' Class for the page
     Implements System.Web.SessionState.IRequiresSessionState
 
+    Public CompanyAwardsDictionary_grid As cCompanyAwardsDictionary_grid
+
 #Region " Page Control Events "
 
     '

@@ -239,7 +239,7 @@ While FlightCompanyDictionary_grid.RecCnt < FlightCompanyDictionary_grid.StopRec
 				FlightCompanyDictionary_grid.LoadDefaultValues() ' Load default values
 				FlightCompanyDictionary_grid.RowOldKey = ""
 			End If
-		ElseIf FlightCompanyDictionary.CurrentAction = "gridedit" Then
+		ElseIf FlightCompanyDictionary.CurrentAction <> "F" Then ' View and edit rows
 			FlightCompanyDictionary_grid.LoadRowValues(FlightCompanyDictionary_grid.Recordset) ' Load row values
 		End If
 		FlightCompanyDictionary.RowType = EW_ROWTYPE_VIEW ' Render view
