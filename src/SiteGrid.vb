@@ -5,7 +5,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
 
     Public MustInherit Class cGridPage
         Inherits AspNetMakerPage
-        Implements IDisposable
 
         Public Recordset As SqlDataReader
         Public StartRec As Integer
@@ -166,18 +165,9 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             ListOptions.Body = body
         End Sub
 
-        Public Sub Page_Terminate(ByVal url As String)
+        Public Overrides Sub Page_Terminate(ByVal url As String)
             If Recordset IsNot Nothing Then Recordset.Close()
-            If Conn IsNot Nothing Then Conn.Dispose()
-            Table.Dispose()
-            If ew_NotEmpty(url) Then
-                HttpContext.Current.Response.Clear()
-                HttpContext.Current.Response.Redirect(url)
-            End If
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Page_Terminate("")
+            MyBase.Page_Terminate(url)
         End Sub
     End Class
 

@@ -4,6 +4,7 @@
 Partial Public Class AspNetMaker9_Travel_System_Centralized
 
     Public Class AspNetMakerPage
+        Implements IDisposable
         Protected m_ParentPage As AspNetMaker9_Travel_System_Centralized
         Protected m_Page As AspNetMakerPage
         Protected m_PageID As String
@@ -84,6 +85,20 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             Dim sFooter As String = ""
             Page_DataRendered(sFooter)
             If ew_NotEmpty(sFooter) Then ew_Write("<p class=""aspnetmaker"">" & sFooter & "</p>")
+        End Sub
+
+        ' Release the connection and the table, then go to url if one is given
+        Public Overridable Sub Page_Terminate(ByVal url As String)
+            If Conn IsNot Nothing Then Conn.Dispose()
+            If m_Table IsNot Nothing Then m_Table.Dispose()
+            If ew_NotEmpty(url) Then
+                HttpContext.Current.Response.Clear()
+                HttpContext.Current.Response.Redirect(url)
+            End If
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Page_Terminate("")
         End Sub
 
         ' Page Data Rendering event

@@ -26,7 +26,6 @@ Public Class login
     '
     Public Class clogin
         Inherits AspNetMakerPage
-        Implements IDisposable
 
         Public Username As String = ""
 
@@ -61,19 +60,6 @@ Public Class login
             Else
                 FailureMessage = Language.Phrase("InvalidUidPwd")
             End If
-        End Sub
-
-        Public Sub Page_Terminate(ByVal url As String)
-            If Conn IsNot Nothing Then Conn.Dispose()
-            ParentPage.Users.Dispose()
-            If ew_NotEmpty(url) Then
-                HttpContext.Current.Response.Clear()
-                HttpContext.Current.Response.Redirect(url)
-            End If
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Page_Terminate("")
         End Sub
     End Class
 

@@ -223,7 +223,7 @@ Class TdsSession
     Function ReadParamValue(r As BinaryReader) As Object
         Dim t As Integer = r.ReadByte()
         Select Case t
-            Case &H26, &H68, &H6D, &H6F, &H6E, &H24 ' INTN, BITN, FLTN, DATETIMN, MONEYN, GUID
+            Case &H26, &H68, &H6D, &H6F ' INTN, BITN, FLTN, DATETIMN
                 r.ReadByte()
                 Dim len As Integer = r.ReadByte()
                 If len = 0 Then Return DBNull.Value
@@ -239,7 +239,7 @@ Class TdsSession
                     Case &H6D
                         If len = 4 Then Return CDbl(BitConverter.ToSingle(b, 0))
                         Return BitConverter.ToDouble(b, 0)
-                    Case &H6F
+                    Case Else
                         Dim d As DateTime
                         If len = 4 Then
                             d = Day0.AddDays(BitConverter.ToUInt16(b, 0)).AddMinutes(BitConverter.ToUInt16(b, 2))
@@ -248,12 +248,6 @@ Class TdsSession
                                 CLng(BitConverter.ToUInt32(b, 4)) * TimeSpan.TicksPerSecond \ 300)
                         End If
                         Return d.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
-                    Case &H6E
-                        Dim m As Long = BitConverter.ToInt32(b, 0)
-                        If len = 8 Then m = (m << 32) Or BitConverter.ToUInt32(b, 4)
-                        Return m / 10000.0
-                    Case Else
-                        Return New Guid(b).ToString()
                 End Select
             Case &H6A, &H6C ' DECIMALN, NUMERICN
                 r.ReadByte()

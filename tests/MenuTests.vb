@@ -1,5 +1,3 @@
-Imports Menu = AspNetMaker9_Travel_System_Centralized.cMenu
-
 ' The main menu on the login page
 Public Class MenuTests
     Private Shared Function Links(ByVal page As String) As String()
@@ -23,7 +21,7 @@ Public Class MenuTests
 
     <Fact>
     Public Sub HiddenItemsHideTheirSubItems()
-        Dim m As New Menu("RootMenu", True)
+        Dim m As New AspNetMaker9_Travel_System_Centralized.cMenu("RootMenu", True)
         m.AddMenuItem(48, "Company", "Companylist.aspx", -1, "", False, False)
         m.AddMenuItem(49, "Branch", "CompanyBranchlist.aspx", 48, "", True, False)
         m.AddMenuItem(52, "Country", "Countrylist.aspx", -1, "", True, False)

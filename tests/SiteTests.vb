@@ -1,11 +1,9 @@
-Imports Site = AspNetMaker9_Travel_System_Centralized
-
 ' Rules of the shared site classes that no page test reaches
 Public Class SiteTests
     <Fact>
     Public Sub FormReadsTheIndexedRow()
         Dim posted As New Specialized.NameValueCollection From {{"key_count", "2"}, {"x2_LanguageID", "5"}, {"x_LanguageID", "9"}}
-        Dim form As New Site.cFormObj(posted)
+        Dim form As New AspNetMaker9_Travel_System_Centralized.cFormObj(posted)
         Assert.Equal("2", form.GetValue("key_count"))
         Assert.Equal("9", form.GetValue("x_LanguageID"))
         form.Index = 2
@@ -16,7 +14,7 @@ Public Class SiteTests
 
     <Fact>
     Public Sub MissingPhrasesAreEmpty()
-        Dim lang As New Site.cLanguage(Nothing)
+        Dim lang As New AspNetMaker9_Travel_System_Centralized.cLanguage(Nothing)
         Assert.Equal("Add Blank Row", lang.Phrase("AddBlankRow"))
         Assert.Equal("", lang.Phrase("NoSuchPhrase"))
         Assert.Equal("Company", lang.MenuPhrase("48", "MenuText"))
