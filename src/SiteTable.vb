@@ -13,7 +13,6 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
         Public Sort As String = ""
         Public CurrentValue As Object
         Public OldValue As Object
-        Public DbValue As Object
         Public ViewValue As Object
         Public EditValue As Object
         Public CellAttrs As New Specialized.OrderedDictionary
@@ -165,11 +164,11 @@ Partial Public Class AspNetMaker9_Travel_System_Centralized
             Return ""
         End Function
 
-        ' Current, old and stored values from the reader's current row
+        ' Current and old values from the reader's current row
         Public Sub LoadRowValues(ByVal rs As IDataRecord)
             For Each fld As cField In Fields.Values
-                fld.DbValue = rs(fld.FldName)
-                fld.CurrentValue = If(IsDBNull(fld.DbValue), Nothing, fld.DbValue)
+                Dim value As Object = rs(fld.FldName)
+                fld.CurrentValue = If(IsDBNull(value), Nothing, value)
                 fld.OldValue = fld.CurrentValue
             Next
         End Sub
