@@ -78,4 +78,24 @@ Public Class GridTests
         Assert.DoesNotContain("Sky Lines", page)
         Assert.DoesNotContain("<textarea name=""x1", page)
     End Sub
+
+    ' In the browser, the grid hosted in a form as its master's page hosts it: Add Blank Row, ValidateForm, Delete
+    <Fact>
+    Public Sub FlightGridScriptAddsChecksAndDeletesRows()
+        Using c As New Chromium()
+            c.Go("login.aspx")
+            c.Run("var f = document.forms[0]; f.username.value = 'editor'; f.password.value = 'editor1'; f.submit();")
+            c.Go(Flight & "&a=gridadd&mode=add")
+            Assert.Empty(c.Errors())
+            Assert.Equal("6|x6_FlightCompanyID,x6_LanguageID,x6_zName|false|Language ID|true|insertdelete|true", c.Run(
+                "document.querySelector('.ewGridUpperPanel a').click();" &
+                "var t = document.querySelector('table.ewGrid'), f = document.createElement('form'), said = [], g = FlightCompanyDictionary_grid;" &
+                "t.parentNode.insertBefore(f, t); f.appendChild(t); window.alert = function(m) { said.push(m); };" &
+                "var names = [].map.call(document.querySelectorAll('#r6_FlightCompanyDictionary [name^=x6_]'), function(e) { return e.name; });" &
+                "f.x6_LanguageID.value = 'abc'; var bad = g.ValidateForm(f); f.x6_LanguageID.value = '3'; var good = g.ValidateForm(f);" &
+                "f.x6_LanguageID.value = 'abc'; document.querySelector('#r6_FlightCompanyDictionary a').click();" &
+                "return [f.key_count.value, names, bad, said, good, f.k6_action.value, g.ValidateForm(f)].join('|');"))
+            Assert.Empty(c.Errors())
+        End Using
+    End Sub
 End Class

@@ -1,12 +1,12 @@
 <%@ Page Language="VB" AutoEventWireup="false" CodeFile="FlightCompanyDictionarygrid.aspx.vb" Inherits="FlightCompanyDictionarygrid" CodePage="65001" %>
 <% If ew_Empty(FlightCompanyDictionary.Export) Then %>
+<script type="text/javascript" src="ew.js"></script>
 <script type="text/javascript">
-<!--
 var FlightCompanyDictionary_grid = new ew_Page("FlightCompanyDictionary_grid");
 
 // extend page with ValidateForm function
 FlightCompanyDictionary_grid.ValidateForm = function(fobj) {
-	var infix = (fobj.a_list.value == "gridinsert") ? "k0_" : "";
+	var infix = ""; // rows are named x<n>_ in add and edit alike
 	var rowcnt = (fobj.key_count && !isNaN(fobj.key_count.value)) ? fobj.key_count.value : 1;
 	for (var i=1; i<=rowcnt; i++) {
 		if (ew_HasValue(fobj, infix + i, "FORM")) {
@@ -35,7 +35,6 @@ FlightCompanyDictionary_grid.ValidateRequired = true; // uses JavaScript validat
 // search highlight properties
 FlightCompanyDictionary_grid.ShowHighlightText = ewLanguage.Phrase("ShowHighlight");
 FlightCompanyDictionary_grid.HideHighlightText = ewLanguage.Phrase("HideHighlight");
-//-->
 </script>
 <% End If %>
 <%
