@@ -8,7 +8,7 @@ Public Class Chromium
     Private ReadOnly Session As String
 
     Public Sub New()
-        DriverProcess = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("chromedriver", "--port=9515") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        DriverProcess = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("chromedriver", "--port=9515") With {.UseShellExecute = False})
         For i As Integer = 1 To 50
             Try
                 If Client.GetStringAsync(Driver & "status").Result.Contains("""ready"":true") Then Exit For
