@@ -339,7 +339,7 @@ Public Class Application_Logo_bv
                 If resize AndAlso cntent.Length > 0 Then
                     ew_ResizeBinary(cntent, width, height, interpolation)
                 End If
-                HttpContext.Current.Response.BinaryWrite(cntent)
+                If cntent.Length > 0 Then HttpContext.Current.Response.BinaryWrite(cntent) ' Mono throws on an empty write
             End If
             ' The reader is closed whether or not a row was found.
             rs.Close()

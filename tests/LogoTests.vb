@@ -41,7 +41,7 @@ Public Class LogoTests
         Assert.Equal(HttpStatusCode.OK, res.StatusCode)
         Assert.Empty(res.Content.ReadAsByteArrayAsync().Result)
         Dim agent As Browser = Browser.SignedIn("agent", "agent1")
-        For Each url As String In {"Application_Logo_bv.aspx", "Application_Logo_bv.aspx?ApplicationID=99", "Application_Logo_bv.aspx?ApplicationID=x"}
+        For Each url As String In {"Application_Logo_bv.aspx", "Application_Logo_bv.aspx?ApplicationID=99", "Application_Logo_bv.aspx?ApplicationID=x", "Application_Logo_bv.aspx?ApplicationID=12"}
             res = agent.GetResponse(url)
             Assert.Equal(HttpStatusCode.OK, res.StatusCode)
             Assert.Empty(res.Content.ReadAsByteArrayAsync().Result)
