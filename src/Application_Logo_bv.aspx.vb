@@ -274,7 +274,7 @@ Public Class Application_Logo_bv
             ' the stored bytes unchanged.
             Dim resize As Boolean = (ew_Get("showthumbnail") = "1")
             Dim interpolation As Integer
-            ' A dimension that is missing or negative becomes 0. For example, thumbnailwidth=120
+            ' A dimension that is missing, negative or not a whole number becomes 0. For example, thumbnailwidth=120
             ' with no height gives width 120 and height 0.
             If (ew_Get("thumbnailwidth") = "") _
                 AndAlso (ew_Get("thumbnailheight") = "") Then
@@ -282,22 +282,22 @@ Public Class Application_Logo_bv
                 height = 0
             Else
                 If ew_Get("thumbnailwidth") <> "" Then
-                    width = Convert.ToInt32(ew_Get("thumbnailwidth"))
+                    width = ew_ConvertToInt(ew_Get("thumbnailwidth"))
                     If Not IsNumeric(width) OrElse ew_ConvertToInt(width) < 0 Then
                         width = 0
                     End If
                 End If
                 If ew_Get("thumbnailheight") <> "" Then
-                    height = Convert.ToInt32(ew_Get("thumbnailheight"))
+                    height = ew_ConvertToInt(ew_Get("thumbnailheight"))
                     If Not IsNumeric(height) OrElse ew_ConvertToInt(height) < 0 Then
                         height = 0
                     End If
                 End If
             End If
-            ' Interpolation must be 0 to 2. A missing or out-of-range value falls back to 1.
+            ' Interpolation must be 0 to 2. A missing, non-numeric or out-of-range value falls back to 1.
             If ew_Get("interpolation") <> "" Then
-                interpolation = Convert.ToInt32(ew_Get("interpolation"))
-                If Not IsNumeric(interpolation) OrElse ew_ConvertToInt(interpolation) < 0 OrElse ew_ConvertToInt(interpolation) > 2 Then
+                interpolation = ew_ConvertToInt(ew_Get("interpolation"))
+                If Not IsNumeric(ew_Get("interpolation")) OrElse ew_ConvertToInt(interpolation) < 0 OrElse ew_ConvertToInt(interpolation) > 2 Then
                     interpolation = 1 ' Use bilinear interpolation
                 End If
             Else
@@ -325,9 +325,9 @@ Public Class Application_Logo_bv
             ' When no row matches, nothing is written and the response stays empty.
             If rs.Read() Then
                 HttpContext.Current.Response.ContentType = "image/bmp"
-                ' The attachment header is added only when Logo is not empty.
+                ' The inline header with a file name is added only when Logo is not empty.
                 If ew_NotEmpty(rs("Logo")) Then
-                    HttpContext.Current.Response.AddHeader("Content-Disposition", "attachment; filename=""" & Convert.ToString(rs("Logo")) & """")
+                    HttpContext.Current.Response.AddHeader("Content-Disposition", "inline; filename=""Logo" & rs("ApplicationID") & ".bmp""")
                 End If
                 ' Write binary content
                 Dim cntent As Byte()

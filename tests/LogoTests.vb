@@ -13,6 +13,7 @@ Public Class LogoTests
     Public Sub SignedInUserGetsTheStoredLogo()
         Dim res As HttpResponseMessage = Browser.SignedIn("agent", "agent1").GetResponse(LogoUrl)
         Assert.Equal("image/bmp", res.Content.Headers.ContentType.MediaType)
+        Assert.Equal("inline; filename=""Logo1.bmp""", res.Content.Headers.ContentDisposition.ToString())
         Assert.Equal(StoredLogo(), res.Content.ReadAsByteArrayAsync().Result)
     End Sub
 
