@@ -126,10 +126,8 @@ Public Class Application_Logo_bv
 
         Public ReadOnly Property PageUrl() As String
             Get
-                Dim sUrl As String
                 ' The URL always ends in "?", so callers can append query parameters directly.
-                sUrl = ew_CurrentPage() & "?"
-                Return sUrl
+                Return ew_CurrentPage() & "?"
             End Get
         End Property
 
@@ -235,10 +233,9 @@ Public Class Application_Logo_bv
         '
         Public Sub Page_Terminate(ByVal url As String)
             Page_Unload()
-            Dim sUrl As String = url
             ' The URL is passed ByRef, so the handler can change or clear the target before any
             ' redirect.
-            Page_Redirecting(sUrl)
+            Page_Redirecting(url)
 
             ' Close connection
             Conn.Dispose()
@@ -248,11 +245,11 @@ Public Class Application_Logo_bv
             Users.Dispose()
 
             ' Go to url if specified
-            If ew_NotEmpty(sUrl) Then
+            If ew_NotEmpty(url) Then
                 ' Whatever was buffered so far is discarded, so only the redirect reaches the
                 ' client.
                 HttpContext.Current.Response.Clear()
-                HttpContext.Current.Response.Redirect(sUrl)
+                HttpContext.Current.Response.Redirect(url)
             End If
         End Sub
 
@@ -283,13 +280,13 @@ Public Class Application_Logo_bv
             Else
                 If ew_Get("thumbnailwidth") <> "" Then
                     width = ew_ConvertToInt(ew_Get("thumbnailwidth"))
-                    If Not IsNumeric(width) OrElse ew_ConvertToInt(width) < 0 Then
+                    If width < 0 Then
                         width = 0
                     End If
                 End If
                 If ew_Get("thumbnailheight") <> "" Then
                     height = ew_ConvertToInt(ew_Get("thumbnailheight"))
-                    If Not IsNumeric(height) OrElse ew_ConvertToInt(height) < 0 Then
+                    If height < 0 Then
                         height = 0
                     End If
                 End If
@@ -297,7 +294,7 @@ Public Class Application_Logo_bv
             ' Interpolation must be 0 to 2. A missing, non-numeric or out-of-range value falls back to 1.
             If ew_Get("interpolation") <> "" Then
                 interpolation = ew_ConvertToInt(ew_Get("interpolation"))
-                If Not IsNumeric(ew_Get("interpolation")) OrElse ew_ConvertToInt(interpolation) < 0 OrElse ew_ConvertToInt(interpolation) > 2 Then
+                If Not IsNumeric(ew_Get("interpolation")) OrElse interpolation < 0 OrElse interpolation > 2 Then
                     interpolation = 1 ' Use bilinear interpolation
                 End If
             Else
@@ -330,16 +327,16 @@ Public Class Application_Logo_bv
                     HttpContext.Current.Response.AddHeader("Content-Disposition", "inline; filename=""Logo" & rs("ApplicationID") & ".bmp""")
                 End If
                 ' Write binary content
-                Dim cntent As Byte()
+                Dim content As Byte()
                 ' Starting from an empty array means a NULL Logo writes zero bytes instead of
                 ' failing.
-                cntent = New Byte() {}
-                If Not IsDBNull((rs("Logo"))) Then cntent = CType(rs("Logo"), Byte())
+                content = New Byte() {}
+                If Not IsDBNull(rs("Logo")) Then content = CType(rs("Logo"), Byte())
                 ' Resizing is skipped for empty content even when a thumbnail was requested.
-                If resize AndAlso cntent.Length > 0 Then
-                    ew_ResizeBinary(cntent, width, height, interpolation)
+                If resize AndAlso content.Length > 0 Then
+                    ew_ResizeBinary(content, width, height, interpolation)
                 End If
-                If cntent.Length > 0 Then HttpContext.Current.Response.BinaryWrite(cntent) ' Mono throws on an empty write
+                If content.Length > 0 Then HttpContext.Current.Response.BinaryWrite(content) ' Mono throws on an empty write
             End If
             ' The reader is closed whether or not a row was found.
             rs.Close()
